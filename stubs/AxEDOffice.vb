@@ -28,7 +28,7 @@ Namespace AxEDOfficeLib
         Inherits UserControl
         Implements System.ComponentModel.ISupportInitialize
 
-        Private ReadOnly box As New TextBox With {.Multiline = True, .ScrollBars = ScrollBars.Both, .Dock = DockStyle.Fill, .AllowDrop = True}
+        Private ReadOnly box As New TextBox With {.Multiline = True, .ScrollBars = ScrollBars.Vertical, .Dock = DockStyle.Fill, .AllowDrop = True}
         Private ReadOnly bar As New ToolStrip
         Private WithEvents doc As New Drawing.Printing.PrintDocument
         Private progId As String = ""
