@@ -76,7 +76,7 @@ Public Class Form1
     End Sub
 
     Private Sub btnSaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveAs.Click
-        AxEDOffice1.SaveAs("d:\officeviewer\1.xlsx", 51)
+        AxEDOffice1.SaveFileDialog()
     End Sub
 
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click

@@ -86,9 +86,11 @@ Namespace AxEDOfficeLib
             box.ReadOnly = False
         End Sub
 
-        ''' <summary>Writes the document's text as it is; the format is taken, not converted.</summary>
-        Public Sub SaveAs(ByVal fileName As String, ByVal format As Integer)
-            File.WriteAllText(fileName, box.Text)
+        ''' <summary>Writes the document's text as it is to the file the user chooses.</summary>
+        Public Sub SaveFileDialog()
+            Using dialog As New System.Windows.Forms.SaveFileDialog
+                If dialog.ShowDialog() = DialogResult.OK Then File.WriteAllText(dialog.FileName, box.Text)
+            End Using
         End Sub
 
         Public Sub CloseDoc()

@@ -48,11 +48,12 @@ Public Class Form1Tests
     Private Sub OpenFile(ByVal button As Button, ByVal name As String, ByVal text As String)
         Dim file = Path.Combine(folder, name)
         IO.File.WriteAllText(file, text)
-        Answering(AddressOf button.PerformClick,
-                  Sub(dialog)
-                      All(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                      Press(dialog, "Open")
-                  End Sub)
+        Answering(AddressOf button.PerformClick, Sub(dialog) ChooseFile(dialog, file, "Open"))
+    End Sub
+
+    Private Shared Sub ChooseFile(ByVal dialog As Form, ByVal file As String, ByVal button As String)
+        All(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+        Press(dialog, button)
     End Sub
 
     <Fact>
@@ -111,12 +112,12 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub SaveAsWritesTheDocument()
-        form.AxEDOffice1.CreateNew("Excel.Application")
-        Box.Text = "1" & vbTab & "2"
-        form.btnSaveAs.PerformClick()
-        Assert.Equal(Box.Text, IO.File.ReadAllText("d:\officeviewer\1.xlsx"))
-        IO.File.Delete("d:\officeviewer\1.xlsx")
+    Public Sub SaveAsWritesTheDocumentWhereTheUserChooses()
+        form.AxEDOffice1.CreateNew("Word.Application")
+        Box.Text = "Dear reader"
+        Dim file = Path.Combine(folder, "letter.docx")
+        Answering(AddressOf form.btnSaveAs.PerformClick, Sub(dialog) ChooseFile(dialog, file, "Save"))
+        Assert.Equal("Dear reader", IO.File.ReadAllText(file))
     End Sub
 
     <Fact>
